@@ -1,0 +1,3 @@
+Public Class cStockGen
+
+End Class

@@ -471,4 +471,283 @@ Public Class Caisse
 		End If
 	End Sub
 End Class
+''' <summary>
+''' A supplier or a store; the stores are the rows of type FournisseurType.Magasin.
+''' </summary>
+<Table(Name:="dbo.FournMag")>  _
+Public Class FournMag
+    Implements System.ComponentModel.INotifyPropertyChanging, System.ComponentModel.INotifyPropertyChanged
+	
+	Private Shared emptyChangingEventArgs As PropertyChangingEventArgs = New PropertyChangingEventArgs(String.Empty)
+	
+	Private _id As Integer
+	
+	Private _type As Integer
+	
+	Private _raison_sociale As String
+	
+	Private _Caisse As EntitySet(Of Caisse)
+	
+	Public Sub New()
+		MyBase.New
+		Me._Caisse = New EntitySet(Of Caisse)(AddressOf Me.attach_Caisse, AddressOf Me.detach_Caisse)
+	End Sub
+	
+	<Column(Storage:="_id", AutoSync:=AutoSync.OnInsert, DbType:="Int NOT NULL IDENTITY", IsPrimaryKey:=true, IsDbGenerated:=true)>  _
+	Public Property id() As Integer
+		Get
+			Return Me._id
+		End Get
+		Set
+			If ((Me._id = value)  _
+						= false) Then
+				Me.SendPropertyChanging
+				Me._id = value
+				Me.SendPropertyChanged("id")
+			End If
+		End Set
+	End Property
+	
+	<Column(Storage:="_type", DbType:="Int NOT NULL")>  _
+	Public Property type() As Integer
+		Get
+			Return Me._type
+		End Get
+		Set
+			If ((Me._type = value)  _
+						= false) Then
+				Me.SendPropertyChanging
+				Me._type = value
+				Me.SendPropertyChanged("type")
+			End If
+		End Set
+	End Property
+	
+	<Column(Storage:="_raison_sociale", DbType:="VarChar(50)")>  _
+	Public Property raison_sociale() As String
+		Get
+			Return Me._raison_sociale
+		End Get
+		Set
+			If ((String.Equals(Me._raison_sociale, value) = false)) Then
+				Me.SendPropertyChanging
+				Me._raison_sociale = value
+				Me.SendPropertyChanged("raison_sociale")
+			End If
+		End Set
+	End Property
+	
+	<Association(Name:="FournMag_Caisse", Storage:="_Caisse", ThisKey:="id", OtherKey:="idMag")>  _
+	Public Property Caisse() As EntitySet(Of Caisse)
+		Get
+			Return Me._Caisse
+		End Get
+		Set
+			Me._Caisse.Assign(value)
+		End Set
+	End Property
+	
+    Public Event PropertyChanging As PropertyChangingEventHandler Implements System.ComponentModel.INotifyPropertyChanging.PropertyChanging
+	
+    Public Event PropertyChanged As PropertyChangedEventHandler Implements System.ComponentModel.INotifyPropertyChanged.PropertyChanged
+	
+	Protected Overridable Sub SendPropertyChanging() 
+		If ((Me.PropertyChangingEvent Is Nothing)  _
+					= false) Then
+			RaiseEvent PropertyChanging(Me, emptyChangingEventArgs)
+		End If
+	End Sub
+	
+	Protected Overridable Sub SendPropertyChanged(ByVal propertyName As [String])
+		If ((Me.PropertyChangedEvent Is Nothing)  _
+					= false) Then
+			RaiseEvent PropertyChanged(Me, New PropertyChangedEventArgs(propertyName))
+		End If
+	End Sub
+	
+	Private Sub attach_Caisse(ByVal entity As Caisse)
+		Me.SendPropertyChanging
+		entity.FournMag = Me
+	End Sub
+	
+	Private Sub detach_Caisse(ByVal entity As Caisse)
+		Me.SendPropertyChanging
+		entity.FournMag = Nothing
+	End Sub
+End Class
+
+<Table(Name:="dbo.Article")>  _
+Public Class Article
+	
+	Private _id As Long
+	
+	Private _codeB_EAN As String
+	
+	<Column(Storage:="_id", DbType:="BigInt NOT NULL", IsPrimaryKey:=true)>  _
+	Public Property id() As Long
+		Get
+			Return Me._id
+		End Get
+		Set
+			Me._id = value
+		End Set
+	End Property
+	
+	<Column(Storage:="_codeB_EAN", DbType:="VarChar(20)")>  _
+	Public Property codeB_EAN() As String
+		Get
+			Return Me._codeB_EAN
+		End Get
+		Set
+			Me._codeB_EAN = value
+		End Set
+	End Property
+End Class
+
+''' <summary>
+''' Quantity of one article in one store.
+''' </summary>
+<Table(Name:="dbo.StockMag")>  _
+Public Class StockMag
+	
+	Private _idMag As Integer
+	
+	Private _idArt As Long
+	
+	Private _quantite As Decimal
+	
+	<Column(Storage:="_idMag", DbType:="Int NOT NULL", IsPrimaryKey:=true)>  _
+	Public Property idMag() As Integer
+		Get
+			Return Me._idMag
+		End Get
+		Set
+			Me._idMag = value
+		End Set
+	End Property
+	
+	<Column(Storage:="_idArt", DbType:="BigInt NOT NULL", IsPrimaryKey:=true)>  _
+	Public Property idArt() As Long
+		Get
+			Return Me._idArt
+		End Get
+		Set
+			Me._idArt = value
+		End Set
+	End Property
+	
+	<Column(Storage:="_quantite", DbType:="Decimal(9,2) NOT NULL")>  _
+	Public Property quantite() As Decimal
+		Get
+			Return Me._quantite
+		End Get
+		Set
+			Me._quantite = value
+		End Set
+	End Property
+End Class
+
+<Table(Name:="dbo.Model")>  _
+Public Class Model
+    Implements System.ComponentModel.INotifyPropertyChanging, System.ComponentModel.INotifyPropertyChanged
+	
+	Private Shared emptyChangingEventArgs As PropertyChangingEventArgs = New PropertyChangingEventArgs(String.Empty)
+	
+	Private _id As Integer
+	
+	Private _Mod_Crit As EntitySet(Of Mod_Crit)
+	
+	Public Sub New()
+		MyBase.New
+		Me._Mod_Crit = New EntitySet(Of Mod_Crit)(AddressOf Me.attach_Mod_Crit, AddressOf Me.detach_Mod_Crit)
+	End Sub
+	
+	<Column(Storage:="_id", AutoSync:=AutoSync.OnInsert, DbType:="Int NOT NULL IDENTITY", IsPrimaryKey:=true, IsDbGenerated:=true)>  _
+	Public Property id() As Integer
+		Get
+			Return Me._id
+		End Get
+		Set
+			If ((Me._id = value)  _
+						= false) Then
+				Me.SendPropertyChanging
+				Me._id = value
+				Me.SendPropertyChanged("id")
+			End If
+		End Set
+	End Property
+	
+	<Association(Name:="Model_Mod_Crit", Storage:="_Mod_Crit", ThisKey:="id", OtherKey:="idMod")>  _
+	Public Property Mod_Crit() As EntitySet(Of Mod_Crit)
+		Get
+			Return Me._Mod_Crit
+		End Get
+		Set
+			Me._Mod_Crit.Assign(value)
+		End Set
+	End Property
+	
+    Public Event PropertyChanging As PropertyChangingEventHandler Implements System.ComponentModel.INotifyPropertyChanging.PropertyChanging
+	
+    Public Event PropertyChanged As PropertyChangedEventHandler Implements System.ComponentModel.INotifyPropertyChanged.PropertyChanged
+	
+	Protected Overridable Sub SendPropertyChanging() 
+		If ((Me.PropertyChangingEvent Is Nothing)  _
+					= false) Then
+			RaiseEvent PropertyChanging(Me, emptyChangingEventArgs)
+		End If
+	End Sub
+	
+	Protected Overridable Sub SendPropertyChanged(ByVal propertyName As [String])
+		If ((Me.PropertyChangedEvent Is Nothing)  _
+					= false) Then
+			RaiseEvent PropertyChanged(Me, New PropertyChangedEventArgs(propertyName))
+		End If
+	End Sub
+	
+	Private Sub attach_Mod_Crit(ByVal entity As Mod_Crit)
+		Me.SendPropertyChanging
+		entity.Model = Me
+	End Sub
+	
+	Private Sub detach_Mod_Crit(ByVal entity As Mod_Crit)
+		Me.SendPropertyChanging
+		entity.Model = Nothing
+	End Sub
+End Class
+
+''' <summary>
+''' Host tables that no code here reads: mapped only so that the context builds.
+''' </summary>
+<Table(Name:="dbo.Fournisseur")>  _
+Public Class Fournisseur
+End Class
+
+<Table(Name:="dbo.SousCategorie")>  _
+Public Class SousCategorie
+End Class
+
+<Table(Name:="dbo.Categorie")>  _
+Public Class Categorie
+End Class
+
+<Table(Name:="dbo.couleur")>  _
+Public Class couleur
+End Class
+
+<Table(Name:="dbo.Taille")>  _
+Public Class Taille
+End Class
+
+<Table(Name:="dbo.StatAchat")>  _
+Public Class StatAchat
+End Class
+
+<Table(Name:="dbo.LigneLivr")>  _
+Public Class LigneLivr
+End Class
+
+<Table(Name:="dbo.LivraisonRetour")>  _
+Public Class LivraisonRetour
+End Class
 #End Region

@@ -1,6 +1,6 @@
 Imports System.Data.Linq.Mapping ' Needed for Mapping 
 
-Module def
+Public Module def
     Public gConfig As New cConfig
     Public gCxString As String
     Public tempDir As String

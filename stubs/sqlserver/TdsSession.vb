@@ -249,7 +249,7 @@ Public Class TdsSession
         For Each statement In TSql.SplitStatements(sql)
             Dim pgSql = TSql.Rewrite(statement)
             Dim verb = statement.TrimStart().Split(" "c, ControlChars.Lf, ControlChars.Cr)(0).ToUpperInvariant()
-            Dim curCmd As UShort = Select_Cmd(verb)
+            Dim curCmd As UShort = CommandCode(verb)
             Try
                 Using cmd As New NpgsqlCommand(pgSql, pg, tx)
                     For Each p In values
@@ -277,7 +277,7 @@ Public Class TdsSession
         Send(w.ToArray())
     End Sub
 
-    Private Shared Function Select_Cmd(verb As String) As UShort
+    Private Shared Function CommandCode(verb As String) As UShort
         Select Case verb
             Case "SELECT" : Return &HC1
             Case "INSERT" : Return &HC3

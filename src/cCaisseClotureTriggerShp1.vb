@@ -69,7 +69,7 @@ Public Class cCaisseClotureTriggerShp1
             Dim AllstockCount = (From s In ctx.StockMag Order By s.idMag Select s.idArt, s.quantite)
             Dim stockInfoList As List(Of String)
             For Each aL In artList
-                stockInfoList = (From x In AllstockCount Where x.idArt = aL.idArt Select quantite = x.quantite.ToString()).ToList
+                stockInfoList = (From x In AllstockCount Where x.idArt = aL.idArt Select quantite = x.quantite.ToString).ToList
                 ' Bit 2 of optionTicket marks a cancelled line, written as "O".
                 Dim isCancelled = If((aL.optionTicket And 2).Value <> 0, "O", "")
                 ' Payment type ids are stored comma-separated; their names are joined with "," so

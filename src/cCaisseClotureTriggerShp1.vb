@@ -4,6 +4,7 @@ Public Class cCaisseClotureTriggerShp1
 
     Private errorStr As Text.StringBuilder
     Private magList As List(Of String)
+    Private magIdList As List(Of Integer)
     Public ReadOnly Property ErrorString As String
         Get
             Return errorStr.ToString
@@ -14,6 +15,7 @@ Public Class cCaisseClotureTriggerShp1
         errorStr = New Text.StringBuilder
         Using ctx = New dcShp1DataContext(gCxString)
             magList = (From m In ctx.FournMag Order By m.id Where m.type = FournisseurType.Magasin Select m.raison_sociale).ToList
+            magIdList = (From m In ctx.FournMag Order By m.id Where m.type = FournisseurType.Magasin Select m.id).ToList
         End Using
     End Sub
 
@@ -38,8 +40,8 @@ Public Class cCaisseClotureTriggerShp1
         Dim errorsFound As Boolean = False
         Dim idList As List(Of Integer)
         Using ctx = New dcShp1DataContext(gCxString)
-            ' Both bounds are inclusive.
-            idList = (From c In ctx.Caisse Where c.idMag = idMag And c.date >= startDate And c.date <= endDate Select c.id).ToList
+            ' Both bounds are inclusive; the end bound takes its whole day.
+            idList = (From c In ctx.Caisse Where c.idMag = idMag And c.date >= startDate And c.date.Date <= endDate.Date Select c.id).ToList
             For Each id In idList
                 If Not GenerateCaisse(id) Then
                     errorsFound = True
@@ -66,10 +68,12 @@ Public Class cCaisseClotureTriggerShp1
                            Where cs.idCaisse = idCaisse And cs.idMagStock = idMag
                            Select art.codeB_EAN, cs.idArt, cs.Fourn, cs.Cat, cs.sCat, cs.Model, cs.ModCrit,
                            cs.Coul, cs.Taille, cs.pAchat, cs.PV, cs.quantite, cs.qteStock, cs.heure, cs.optionTicket, cs.typesReglements)
-            Dim AllstockCount = (From s In ctx.StockMag Order By s.idMag Select s.idArt, s.quantite)
+            Dim AllstockCount = (From s In ctx.StockMag Order By s.idMag Select s.idArt, stockIdMag = s.idMag, s.quantite)
             Dim stockInfoList As List(Of String)
             For Each aL In artList
-                stockInfoList = (From x In AllstockCount Where x.idArt = aL.idArt Select quantite = x.quantite.ToString).ToList
+                ' One column per store of the header, empty where the store has no stock row.
+                Dim artStock = (From x In AllstockCount Where x.idArt = aL.idArt Select x.stockIdMag, quantite = x.quantite.ToString).ToDictionary(Function(x) x.stockIdMag, Function(x) x.quantite)
+                stockInfoList = (From i In magIdList Select If(artStock.ContainsKey(i), artStock(i), "")).ToList
                 ' Bit 2 of optionTicket marks a cancelled line, written as "O".
                 Dim isCancelled = If((aL.optionTicket And 2).Value <> 0, "O", "")
                 ' Payment type ids are stored comma-separated; their names are joined with "," so

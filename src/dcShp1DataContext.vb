@@ -318,7 +318,7 @@ Public Class Caisse
             If ((Me._date = value) = false) Then
                 Me.SendPropertyChanging()
                 Me._date = value
-                Me.SendPropertyChanged("[date]")
+                Me.SendPropertyChanged("date")
             End If
         End Set
 	End Property

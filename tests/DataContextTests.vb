@@ -65,6 +65,10 @@ Public Class DataContextTests
             Dim saved = dc.Caisse.Single()
             Assert.Equal(saved.idMag, saved.FournMag.id)
             Assert.Equal("Lyon", saved.FournMag.raison_sociale)
+            Dim changed As New List(Of String)
+            AddHandler saved.PropertyChanged, Sub(sender, e) changed.Add(e.PropertyName)
+            saved.date = New Date(2026, 3, 3)
+            Assert.Equal({"date"}, changed)
         End Using
     End Sub
 

@@ -58,12 +58,14 @@ Public Class ExportTests
     <Fact>
     Public Sub Trigger_TakesTheStoresByIdForTheStockColumns()
         Dim zeta = AddStore("Zeta")
-        AddStore("Fourn", FournisseurType.Fournisseur)
-        AddStore("Alpha")
-        AddCaisse(zeta, New Date(2026, 3, 2))
+        Dim fourn = AddStore("Fourn", FournisseurType.Fournisseur)
+        Dim alpha = AddStore("Alpha")
+        AddArticle(1001, "3000000000011", fourn, 9D, alpha, 4D)
+        AddLine(AddCaisse(zeta, New Date(2026, 3, 2)), 1001, 0, "", "1")
         Assert.True(New cCaisseClotureTriggerShp1().GenerateCaissesJour(New Date(2026, 3, 2)))
-        Dim header = IO.File.ReadAllLines(IO.Path.Combine(tempDir, "Zeta_20260302.csv"))(0)
-        Assert.EndsWith(";qté;stock;Zeta;Alpha", header)
+        Dim lines = IO.File.ReadAllLines(IO.Path.Combine(tempDir, "Zeta_20260302.csv"))
+        Assert.EndsWith(";qté;stock;Zeta;Alpha", lines(0))
+        Assert.EndsWith(";3.00;;4.00", lines(1))
     End Sub
 
     <Fact>
@@ -92,7 +94,7 @@ Public Class ExportTests
     Public Sub GenerateMultiCaisse_ExportsOneStoresRangeBoundsIncluded()
         Dim paris = AddStore("Paris"), lyon = AddStore("Lyon")
         For dayOfMonth = 1 To 4
-            AddCaisse(paris, New Date(2026, 3, dayOfMonth))
+            AddCaisse(paris, New Date(2026, 3, dayOfMonth, 18, 0, 0))
         Next
         AddCaisse(lyon, New Date(2026, 3, 2))
         Assert.True(New cCaisseClotureTriggerShp1().GenerateMultiCaisse(paris.id, New Date(2026, 3, 2), New Date(2026, 3, 3)))

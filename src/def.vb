@@ -1,5 +1,3 @@
-Imports System.Data.Linq.Mapping ' Needed for Mapping 
-
 Public Module def
     Public gConfig As New cConfig
     Public gCxString As String

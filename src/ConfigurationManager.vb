@@ -24,8 +24,7 @@ Public Class ConfigurationManager
         Using _dc As New dcShp1DataContext(gCxString)
             ' First throws when the row is absent, so ReadConfig must run beforehand.
             Dim version As Version = _dc.Version.First(Function(x) x.nom = _key)
-            Dim configContent As String = GetStringConfig(gConfig)
-            version.version = configContent
+            version.version = GetStringConfig(gConfig)
             _dc.SubmitChanges()
         End Using
     End Sub

@@ -307,8 +307,8 @@ Public Class Mod_Crit
         MyBase.New()
         ' A default EntityRef holds no entity and reports nothing loaded or assigned, so the first
         ' call to either setter always runs.
-        Me._Critere = CType(Nothing, EntityRef(Of Critere))
-        Me._Model = CType(Nothing, EntityRef(Of Model))
+        Me._Critere = Nothing
+        Me._Model = Nothing
     End Sub
 
 End Class

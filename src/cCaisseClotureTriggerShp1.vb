@@ -68,11 +68,11 @@ Public Class cCaisseClotureTriggerShp1
                            Where cs.idCaisse = idCaisse And cs.idMagStock = idMag
                            Select art.codeB_EAN, cs.idArt, cs.Fourn, cs.Cat, cs.sCat, cs.Model, cs.ModCrit,
                            cs.Coul, cs.Taille, cs.pAchat, cs.PV, cs.quantite, cs.qteStock, cs.heure, cs.optionTicket, cs.typesReglements)
-            Dim AllstockCount = (From s In ctx.StockMag Order By s.idMag Select s.idArt, stockIdMag = s.idMag, s.quantite)
+            Dim allStock = (From s In ctx.StockMag Order By s.idMag Select s.idArt, stockIdMag = s.idMag, s.quantite)
             Dim stockInfoList As List(Of String)
             For Each aL In artList
                 ' One column per store of the header, empty where the store has no stock row.
-                Dim artStock = (From x In AllstockCount Where x.idArt = aL.idArt Select x.stockIdMag, quantite = x.quantite.ToString).ToDictionary(Function(x) x.stockIdMag, Function(x) x.quantite)
+                Dim artStock = (From x In allStock Where x.idArt = aL.idArt Select x.stockIdMag, quantite = x.quantite.ToString).ToDictionary(Function(x) x.stockIdMag, Function(x) x.quantite)
                 stockInfoList = (From i In magIdList Select If(artStock.ContainsKey(i), artStock(i), "")).ToList
                 ' Bit 2 of optionTicket marks a cancelled line, written as "O".
                 Dim isCancelled = If((aL.optionTicket And 2).Value <> 0, "O", "")
